@@ -61,7 +61,9 @@ Friend Module UI
             Dim button = f.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = CStr(If(TypeOf answer Is String, answer, "OK")))
             If button IsNot Nothing Then button.PerformClick() Else f.Close()
         ElseIf TypeOf answer Is Action(Of Form) Then
-            CType(answer, Action(Of Form))(f)
+            ' Run after the tick: a window that the action opens needs the next tick.
+            Dim act = CType(answer, Action(Of Form))
+            f.BeginInvoke(New MethodInvoker(Sub() act(f)))
         Else
             Messages.Add("unexpected window " & f.Text)
             f.Close()
@@ -97,5 +99,32 @@ Friend Module Db
 
     Friend Function Value(ByVal sql As String) As Object
         Return Cnn.GetSingleValue(sql)
+    End Function
+End Module
+
+''' <summary>The base rows the tests' bills refer to, and the menu and bill events they raise.</summary>
+Friend Module Fixture
+    Friend Sub Seed()
+        Sql("insert into Base_Client(FID,FCode,FName,FShortName) values (101,'P1','供应商一','供一'),(102,'C1','客户一','客一'),(103,'P3','供应商三','供三') on conflict do nothing",
+            "insert into Base_Storage(FID,FCode,FName) values (201,'S1','一号仓'),(202,'S2','二号仓') on conflict do nothing",
+            "insert into Base_Materiel(FID,FCode,FName) values (301,'M1','螺丝'),(302,'M2','螺母'),(303,'M3','垫片'),(305,'M5','弹簧'),(306,'M6','铆钉') on conflict do nothing",
+            "insert into Base_Account(FID,FCode,FName) values (401,'A1','现金') on conflict do nothing")
+    End Sub
+
+    Friend Sub Menu(ByVal command As String)
+        EasyMenu.EventHandler.RaiseCommandClick(Nothing, New Easy.Win.MainMenu.EventHandler.CommandClickEventArgs With {.CommandName = command})
+    End Sub
+
+    ''' <summary>A data window of the template with header values given as name, value pairs.</summary>
+    Friend Function Bill(ByVal templateID As String, ByVal ParamArray pairs As Object()) As Easy.Win.EasyBill.DataWindow
+        Dim dw As New Easy.Win.EasyBill.DataWindow(templateID)
+        For i = 0 To pairs.Length - 1 Step 2
+            dw.BaseItemValue(CStr(pairs(i))) = pairs(i + 1)
+        Next
+        Return dw
+    End Function
+
+    Friend Function Rows(ByVal grid As Easy.Win.EasyGrid, ByVal col As String) As List(Of Object)
+        Return Enumerable.Range(0, grid.Rows.Count).Select(Function(i) grid.Item(i, col)).ToList()
     End Function
 End Module

@@ -6,6 +6,8 @@ Imports NUnit.Framework.Internal
 
 ''' <summary>Runs every test of this assembly on one thread and ends with "N passed, N failed".</summary>
 Module Program
+    Private ReadOnly Out As IO.TextWriter = Console.Out
+
     Function Main(ByVal args As String()) As Integer
         Dim runner As New NUnitTestAssemblyRunner(New DefaultTestAssemblyBuilder())
         runner.Load(GetType(Program).Assembly, New Dictionary(Of String, Object) From {{"NumberOfTestWorkers", 0}})
@@ -23,11 +25,11 @@ Module Program
 
         Public Sub TestFinished(ByVal result As ITestResult) Implements ITestListener.TestFinished
             If result.HasChildren Then Exit Sub
-            Console.WriteLine(result.ResultState.Status.ToString().ToUpper() & " " & result.FullName & If(result.Message <> "", ": " & result.Message, ""))
+            Out.WriteLine(result.ResultState.Status.ToString().ToUpper() & " " & result.FullName & If(result.Message <> "", ": " & result.Message & vbLf & result.StackTrace, ""))
         End Sub
 
         Public Sub TestOutput(ByVal output As TestOutput) Implements ITestListener.TestOutput
-            Console.Write(output.Text)
+            Out.Write(output.Text)
         End Sub
 
         Public Sub SendMessage(ByVal message As TestMessage) Implements ITestListener.SendMessage

@@ -6,7 +6,7 @@ Public Class MonthEndTests
     Public Sub OpenNovember()
         Seed()
         Sql("delete from Period Where FYear<>0", "update Period set FStartDate='2026-11-01' Where FPeriod='000000'", "update t_r_syspara set FValue='0' Where FKey='PeriodDay'",
-            "delete from Bill_StockInput_Base Where FDate<'2026-12-01'", "delete from Bill_SaleOutput_Base Where FDate<'2026-12-01'",
+            "delete from Bill_StockInput_Base Where FDate<'2026-12-01'", "delete from Bill_SaleOutput_Base Where FDate<'2026-12-01'", "delete from Bill_StockInput_Detail Where FBillID=1601", "delete from Bill_SaleOutput_Detail Where FBillID=1602",
             "delete from Materiel_Stock Where FMaterielID=303",
             "insert into Bill_StockInput_Base(FBillID,FBillNo,FBillType,FDate,FCheck1,FStorageID,FProviderID,FMoney) values (1601,'RK1601','StockInput','2026-11-05',1,201,101,100)",
             "insert into Bill_StockInput_Detail(FBillID,FOrder,FMaterielID,FNumber,FPrice,FMoney) values (1601,1,303,10,10,100)",

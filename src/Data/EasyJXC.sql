@@ -79,14 +79,15 @@ create table Bill_Lend_Base (FBillID int primary key, FBillNo varchar(50), FBill
   FClientID int, FAccountID int, FDirection varchar(20), FMoney numeric default 0);
 create table Bill_Lend_Detail (FBillID int, FOrder int, FComment varchar(255));
 
--- Sync triggers: a change of an opening figure moves the matching current figure by the same amount.
+-- Sync triggers: a change of an opening figure moves the matching current figure by the same amount,
+-- unless the same statement sets the current figure itself.
 create function t_I_SynEditOnMaterielStock() returns trigger language plpgsql as $$
 begin
   if tg_op = 'INSERT' then
     new.FStockNumber := coalesce(new.FInitNumber, 0); new.FStockMoney := coalesce(new.FInitMoney, 0);
   else
-    new.FStockNumber := coalesce(new.FStockNumber, 0) + coalesce(new.FInitNumber, 0) - coalesce(old.FInitNumber, 0);
-    new.FStockMoney := coalesce(new.FStockMoney, 0) + coalesce(new.FInitMoney, 0) - coalesce(old.FInitMoney, 0);
+    if new.FStockNumber is not distinct from old.FStockNumber then new.FStockNumber := coalesce(new.FStockNumber, 0) + coalesce(new.FInitNumber, 0) - coalesce(old.FInitNumber, 0); end if;
+    if new.FStockMoney is not distinct from old.FStockMoney then new.FStockMoney := coalesce(new.FStockMoney, 0) + coalesce(new.FInitMoney, 0) - coalesce(old.FInitMoney, 0); end if;
   end if;
   return new;
 end $$;
@@ -98,10 +99,10 @@ begin
     new.FLessPayable := coalesce(new.FInitPayable, 0); new.FLessReceivable := coalesce(new.FInitReceivable, 0);
     new.FLessBorrow := coalesce(new.FInitBorrow, 0); new.FLessLend := coalesce(new.FInitLend, 0);
   else
-    new.FLessPayable := coalesce(new.FLessPayable, 0) + coalesce(new.FInitPayable, 0) - coalesce(old.FInitPayable, 0);
-    new.FLessReceivable := coalesce(new.FLessReceivable, 0) + coalesce(new.FInitReceivable, 0) - coalesce(old.FInitReceivable, 0);
-    new.FLessBorrow := coalesce(new.FLessBorrow, 0) + coalesce(new.FInitBorrow, 0) - coalesce(old.FInitBorrow, 0);
-    new.FLessLend := coalesce(new.FLessLend, 0) + coalesce(new.FInitLend, 0) - coalesce(old.FInitLend, 0);
+    if new.FLessPayable is not distinct from old.FLessPayable then new.FLessPayable := coalesce(new.FLessPayable, 0) + coalesce(new.FInitPayable, 0) - coalesce(old.FInitPayable, 0); end if;
+    if new.FLessReceivable is not distinct from old.FLessReceivable then new.FLessReceivable := coalesce(new.FLessReceivable, 0) + coalesce(new.FInitReceivable, 0) - coalesce(old.FInitReceivable, 0); end if;
+    if new.FLessBorrow is not distinct from old.FLessBorrow then new.FLessBorrow := coalesce(new.FLessBorrow, 0) + coalesce(new.FInitBorrow, 0) - coalesce(old.FInitBorrow, 0); end if;
+    if new.FLessLend is not distinct from old.FLessLend then new.FLessLend := coalesce(new.FLessLend, 0) + coalesce(new.FInitLend, 0) - coalesce(old.FInitLend, 0); end if;
   end if;
   return new;
 end $$;
@@ -112,7 +113,7 @@ begin
   if tg_op = 'INSERT' then
     new.FMoney := coalesce(new.FInitMoney, 0);
   else
-    new.FMoney := coalesce(new.FMoney, 0) + coalesce(new.FInitMoney, 0) - coalesce(old.FInitMoney, 0);
+    if new.FMoney is not distinct from old.FMoney then new.FMoney := coalesce(new.FMoney, 0) + coalesce(new.FInitMoney, 0) - coalesce(old.FInitMoney, 0); end if;
   end if;
   return new;
 end $$;

@@ -105,7 +105,8 @@ End Module
 ''' <summary>The base rows the tests' bills refer to, and the menu and bill events they raise.</summary>
 Friend Module Fixture
     Friend Sub Seed()
-        Sql("insert into Base_Client(FID,FCode,FName,FShortName) values (101,'P1','供应商一','供一'),(102,'C1','客户一','客一'),(103,'P3','供应商三','供三') on conflict do nothing",
+        Sql("insert into Base_Client(FID,FCode,FName,FShortName) values (101,'P1','供应商一','供一'),(102,'C1','客户一','客一'),(103,'P3','供应商三','供三'),(104,'P4','供应商四','供四') on conflict do nothing",
+            "update Period set FStartDate='2026-12-01' Where FPeriod='000000'",
             "insert into Base_Storage(FID,FCode,FName) values (201,'S1','一号仓'),(202,'S2','二号仓') on conflict do nothing",
             "insert into Base_Materiel(FID,FCode,FName) values (301,'M1','螺丝'),(302,'M2','螺母'),(303,'M3','垫片'),(305,'M5','弹簧'),(306,'M6','铆钉') on conflict do nothing",
             "insert into Base_Account(FID,FCode,FName) values (401,'A1','现金') on conflict do nothing")

@@ -11,7 +11,8 @@ as_pg() { runuser -u postgres -- "$@"; }
 
 case "$1" in
 start)
-  mkdir -p "$PG"; chown postgres "$PG"; chmod o+x "$ROOT"
+  mkdir -p "$PG"; chown postgres "$PG"
+  d="$ROOT"; while [ "$d" != "/" ]; do chmod o+x "$d"; d="$(dirname "$d")"; done
   if [ ! -f "$PG/data/PG_VERSION" ]; then
     as_pg $BIN/initdb -D "$PG/data" -U postgres -A trust -E UTF8 --locale=C.UTF-8 >/dev/null
   fi

@@ -87,12 +87,17 @@ Public Class AccountSetTests
                                                                                End Sub)}.Concat(answers).ToArray())
     End Function
 
-    <Test>
-    Public Sub StocktakeBaselineSavesOneStoragesClosingStock()
+    ''' <summary>No baselines; material 306 in storage 201: opening 8 / 80, an input of 2 / 20 on 2026-12-08.</summary>
+    Private Shared Sub OpeningAndOneInputOf306()
         Sql("delete from Materiel_Stock_Check", "delete from Materiel_Stock Where FMaterielID=306", "insert into Materiel_Stock(FMaterielID,FStorageID,FInitNumber,FInitMoney) values (306,201,8,80)",
             "delete from Bill_StockInput_Base Where FBillID=1801", "delete from Bill_StockInput_Detail Where FBillID=1801",
             "insert into Bill_StockInput_Base(FBillID,FBillNo,FBillType,FDate,FCheck1,FStorageID,FProviderID,FMoney) values (1801,'RK1801','StockInput','2026-12-08',1,201,101,20)",
             "insert into Bill_StockInput_Detail(FBillID,FOrder,FMaterielID,FNumber,FPrice,FMoney) values (1801,1,306,2,10,20)")
+    End Sub
+
+    <Test>
+    Public Sub StocktakeBaselineSavesOneStoragesClosingStock()
+        OpeningAndOneInputOf306()
         Assert.That(SavePointStock(201, #12/10/2026#, "Yes", "OK"), [Is].EqualTo({"确定计算并保存指定仓库指定日期的结存数据？", "下发完毕！"}))
         Assert.That(Value("Select FStockNumber||'/'||FStockMoney||'/'||FDate from Materiel_Stock_Check Where FMaterielID=306 And FStorageID=201"), [Is].EqualTo("10/100/2026-12-10"))
         SavePointStock(201, #12/5/2026#, "Yes", "OK", "Yes")
@@ -101,10 +106,7 @@ Public Class AccountSetTests
 
     <Test>
     Public Sub SecondBaselineOfAStorageReplacesItsOldDate()
-        Sql("delete from Materiel_Stock_Check", "delete from Materiel_Stock Where FMaterielID=306", "insert into Materiel_Stock(FMaterielID,FStorageID,FInitNumber,FInitMoney) values (306,201,8,80)",
-            "delete from Bill_StockInput_Base Where FBillID=1801", "delete from Bill_StockInput_Detail Where FBillID=1801",
-            "insert into Bill_StockInput_Base(FBillID,FBillNo,FBillType,FDate,FCheck1,FStorageID,FProviderID,FMoney) values (1801,'RK1801','StockInput','2026-12-08',1,201,101,20)",
-            "insert into Bill_StockInput_Detail(FBillID,FOrder,FMaterielID,FNumber,FPrice,FMoney) values (1801,1,306,2,10,20)")
+        OpeningAndOneInputOf306()
         SavePointStock(201, #12/10/2026#, "Yes", "OK")
         SavePointStock(201, #12/5/2026#, "Yes", "OK")
         Assert.That(Value("Select string_agg(FDate||':'||FStockNumber,',') from Materiel_Stock_Check Where FMaterielID=306"), [Is].EqualTo("2026-12-05:8"))

@@ -2,23 +2,17 @@
 Namespace Easy.Win.EasyBase
 
     Public Class EasyBase
-        Private Shared mMain As EasyDBConnection
+        ''' <summary>The main connection, also for the controls and windows of this part.</summary>
+        Friend Shared Main As EasyDBConnection
         Private ReadOnly mEvents As New EventHandler
 
-        ''' <summary>The main connection; controls whose Connection is Nothing use it.</summary>
         Public Property ConnectionMain As EasyDBConnection
             Get
-                Return mMain
+                Return Main
             End Get
             Set(ByVal value As EasyDBConnection)
-                mMain = value
+                Main = value
             End Set
-        End Property
-
-        Friend Shared ReadOnly Property SharedConnection As EasyDBConnection
-            Get
-                Return mMain
-            End Get
         End Property
 
         Public Property ConnectionAccount As EasyDBConnection
@@ -136,7 +130,7 @@ Namespace Easy.Win.EasyBase
         Private Sub LoadRows()
             If mLoaded Then Exit Sub
             mLoaded = True
-            Dim cnn = If(Connection, EasyBase.SharedConnection)
+            Dim cnn = If(Connection, EasyBase.Main)
             Dim sql = "Select * from " & TableName.Trim()
             Dim filters = {FixedAttachFilter, TempAttachFilter}.Where(Function(f) f <> "").ToArray()
             If filters.Length > 0 Then sql &= " Where " & String.Join(" And ", filters)
@@ -175,7 +169,7 @@ Namespace Easy.Win.EasyBase
         Protected Overrides Sub OnHandleCreated(ByVal e As System.EventArgs)
             MyBase.OnHandleCreated(e)
             Nodes.Clear()
-            For Each r As DataRow In EasyBase.SharedConnection.GetDataTable("Select FID,FCode,FName from Base_Materiel Order by FCode").Rows
+            For Each r As DataRow In EasyBase.Main.GetDataTable("Select FID,FCode,FName from Base_Materiel Order by FCode").Rows
                 Nodes.Add(New TreeNode(r("FCode") & " " & r("FName")) With {.Tag = r("FID")})
             Next
         End Sub

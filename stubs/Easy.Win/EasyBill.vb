@@ -8,22 +8,17 @@ Namespace Easy.Win.EasyBill
     End Enum
 
     Public Class EasyBill
-        Private Shared mMain As EasyDBConnection
+        ''' <summary>The main connection, also for the controls and windows of this part.</summary>
+        Friend Shared Main As EasyDBConnection
         Private ReadOnly mEvents As New EventHandler
 
         Public Property ConnectionMain As EasyDBConnection
             Get
-                Return mMain
+                Return Main
             End Get
             Set(ByVal value As EasyDBConnection)
-                mMain = value
+                Main = value
             End Set
-        End Property
-
-        Friend Shared ReadOnly Property SharedConnection As EasyDBConnection
-            Get
-                Return mMain
-            End Get
         End Property
 
         Public Property ConnectionAccount As EasyDBConnection
@@ -44,8 +39,8 @@ Namespace Easy.Win.EasyBill
         ''' <summary>Runs the named custom data query (t_CustomData) with the filter, lets the user
         ''' confirm the rows and returns them; Nothing on cancel.</summary>
         Public Function SelCustomData(ByVal name As String, ByVal filter As String, ByVal a As Object, ByVal b As Object, ByVal c As Object, ByVal multiSelect As Boolean) As DataTable
-            Dim sql = CStr(mMain.Query("Select FSQL from t_CustomData Where FName=@p0", name).Rows(0)(0))
-            Dim dt = mMain.GetDataTable("Select * from (" & sql & ") a" & If(filter <> "", " Where " & filter, ""))
+            Dim sql = CStr(Main.Query("Select FSQL from t_CustomData Where FName=@p0", name).Rows(0)(0))
+            Dim dt = Main.GetDataTable("Select * from (" & sql & ") a" & If(filter <> "", " Where " & filter, ""))
             Using f As New Form With {.Text = name, .Width = 600, .Height = 400, .StartPosition = FormStartPosition.CenterScreen}
                 Dim view As New DataGridView With {.Dock = DockStyle.Fill, .DataSource = dt, .ReadOnly = True}
                 Dim ok As New Button With {.Text = "确定", .DialogResult = DialogResult.OK, .Dock = DockStyle.Bottom}
@@ -89,7 +84,7 @@ Namespace Easy.Win.EasyBill
 
         ''' <summary>The editor of a header field; Nothing unless the template has that field (t_m_ctl_base).</summary>
         Public Function BaseItemEditor(ByVal name As String) As Object
-            If EasyBill.SharedConnection.Query("Select 1 from t_m_ctl_base Where FTemplateID=@p0 And FFieldName=@p1", TemplateID, name).Rows.Count = 0 Then Return Nothing
+            If EasyBill.Main.Query("Select 1 from t_m_ctl_base Where FTemplateID=@p0 And FFieldName=@p1", TemplateID, name).Rows.Count = 0 Then Return Nothing
             Return New TextBox With {.Name = name, .Text = CStr(BaseItemValue(name) & "")}
         End Function
     End Class

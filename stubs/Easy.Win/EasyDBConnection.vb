@@ -50,13 +50,7 @@ Namespace Easy.Win
         End Function
 
         Public Function GetDataTable(ByVal sql As String) As DataTable
-            Dim dt As New DataTable
-            Using cmd = NewCommand(sql)
-                Using da As New SqlDataAdapter(cmd)
-                    da.Fill(dt)
-                End Using
-            End Using
-            Return dt
+            Return Query(sql)
         End Function
 
         Public Function GetSingleRow(ByVal sql As String) As DataRow
@@ -66,9 +60,7 @@ Namespace Easy.Win
         End Function
 
         Public Function Execute(ByVal sql As String) As Integer
-            Using cmd = NewCommand(sql)
-                Return cmd.ExecuteNonQuery()
-            End Using
+            Return Exec(sql)
         End Function
 
         ''' <summary>A command whose values are the parameters @p0, @p1, ...</summary>
@@ -82,7 +74,7 @@ Namespace Easy.Win
 
         Friend Function Query(ByVal sql As String, ByVal ParamArray values As Object()) As DataTable
             Dim dt As New DataTable
-            Using da As New SqlDataAdapter(NewCommand(sql, values))
+            Using cmd = NewCommand(sql, values), da As New SqlDataAdapter(cmd)
                 da.Fill(dt)
             End Using
             Return dt

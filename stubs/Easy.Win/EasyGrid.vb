@@ -93,9 +93,8 @@ Namespace Easy.Win
         Public Sub Retrieve()
             Dim result = Connection.GetDataTable(SourceString)
             Dim table = mTable.Clone()
-            table.Rows.Clear()
             For Each col As DataColumn In result.Columns
-                If FindColumn(table, col.ColumnName) Is Nothing Then
+                If table.Columns(col.ColumnName) Is Nothing Then
                     Dim added = table.Columns.Add(col.ColumnName, GetType(Object))
                     added.ExtendedProperties("Visible") = mColumnInfo = ""
                 End If
@@ -127,15 +126,8 @@ Namespace Easy.Win
             Next
         End Sub
 
-        Private Shared Function FindColumn(ByVal table As DataTable, ByVal name As String) As DataColumn
-            For Each col As DataColumn In table.Columns
-                If String.Equals(col.ColumnName, name, StringComparison.OrdinalIgnoreCase) Then Return col
-            Next
-            Return Nothing
-        End Function
-
         Friend Function GetColumn(ByVal name As String) As DataColumn
-            Dim col = FindColumn(mTable, name)
+            Dim col = mTable.Columns(name)
             If col Is Nothing Then col = mTable.Columns.Add(name, GetType(Object))
             Return col
         End Function
@@ -166,7 +158,7 @@ Namespace Easy.Win
         Public Property Item(Optional ByVal row As Integer = -1, Optional ByVal col As String = Nothing, Optional ByVal unused As Object = Nothing, Optional ByVal byFieldName As Boolean = False) As Object
             Get
                 If row = -1 Then row = Me.Row
-                Dim c = FindColumn(mTable, col)
+                Dim c = mTable.Columns(col)
                 If c Is Nothing OrElse row < 0 Then Return Nothing
                 Dim v = mTable.Rows(row)(c)
                 Return If(IsDBNull(v), Nothing, v)
@@ -268,7 +260,7 @@ Namespace Easy.Win
             End Sub
 
             Public Function IndexOf(ByVal name As String, ByVal byFieldName As Boolean) As Integer
-                Dim c = FindColumn(mGrid.mTable, name)
+                Dim c = mGrid.mTable.Columns(name)
                 Return If(c Is Nothing, -1, c.Ordinal)
             End Function
 

@@ -159,7 +159,8 @@ Namespace Easy.Win.EasyUser
 
         ''' <summary>The next free key of a table, counted in t_DBKey.</summary>
         Public Function GetDBKey(ByVal table As String, ByVal field As String) As Integer
-            Dim kept = Val(mConnection.GetSingleValue("Select max(FMaxKey) from t_DBKey Where FTableName='" & DB.SQLEncode(table) & "' And FFieldName='" & DB.SQLEncode(field) & "'") & "")
+            Dim t = mConnection.Query("Select FMaxKey from t_DBKey Where FTableName=@p0 And FFieldName=@p1", table, field)
+            Dim kept = If(t.Rows.Count = 0, 0, Val(t.Rows(0)(0) & ""))
             Dim used = Val(mConnection.GetSingleValue("Select max(" & field & ") from " & table) & "")
             Dim key = CInt(Math.Max(kept, used)) + 1
             If mConnection.Exec("Update t_DBKey set FMaxKey=@p0 Where FTableName=@p1 And FFieldName=@p2", CStr(key), table, field) = 0 Then

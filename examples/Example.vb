@@ -122,7 +122,8 @@ Module Example
                 Fill(dw.Grid)
                 Dim values As New Dictionary(Of String, Object) From {{"TemplateID", Setting("template")}, {"BillID", CInt(Val(Setting("bill")))}, {"DataWindow", dw}, {"Grid", dw.Grid}}
                 For Each p In Pairs("arg")
-                    values(p(0)) = If(p(0) = "Col", CObj(dw.Grid.Cols.IndexOf(p(1), True)), Parse(p(1)))
+                    Dim text = e.GetType().GetProperty(p(0))?.PropertyType Is GetType(String)
+                    values(p(0)) = If(p(0) = "Col", CObj(dw.Grid.Cols.IndexOf(p(1), True)), If(text, p(1), Parse(p(1))))
                 Next
                 For Each v In values
                     Dim prop = e.GetType().GetProperty(v.Key)

@@ -293,13 +293,16 @@ Module ModProc
                             Grid.Item(I, "FMoney") = 0
                         Next
                         Dim Money As Double
+                        Dim Sign As Integer = 1
                         ' For type 1 the pool is the absolute value of FTotalMoney. For any other
-                        ' type it is the bill's own FMoney, taken with its sign.
+                        ' type it is the absolute value of the bill's own FMoney, and the listed
+                        ' rows owe negative amounts, so they are counted with Sign -1.
                         Select Case CShort(CType(e.DataWindow, Easy.Win.EasyBill.DataWindow).BaseItemValue("FType"))
                             Case 1
                                 Money = Math.Abs(CType(e.DataWindow, Easy.Win.EasyBill.DataWindow).BaseItemValue("FTotalMoney"))
                             Case Else
-                                Money = CType(e.DataWindow, Easy.Win.EasyBill.DataWindow).BaseItemValue("FMoney")
+                                Money = Math.Abs(CType(e.DataWindow, Easy.Win.EasyBill.DataWindow).BaseItemValue("FMoney"))
+                                Sign = -1
                         End Select
 
                         ' Greedy allocation over the rows in grid order, which is oldest bill
@@ -310,13 +313,14 @@ Module ModProc
                         ' 100 and 200: the first row gets 100 and leaves 150; the second gives
                         ' -50, so it gets -50 + 200 = 150 and the loop ends. If the pool runs out
                         ' exactly (Money = 0), that row still gets its full amount through the
-                        ' Else branch and later rows stay at 0.
+                        ' Else branch and later rows stay at 0. With Sign -1, pool 150 and rows
+                        ' outstanding -100 and -200 give -100 and -50.
                         For I = 0 To Grid.Rows.Count - 1
-                            Money = Money - Grid.Item(I, "FLessMoney")
+                            Money = Money - Sign * Grid.Item(I, "FLessMoney")
                             If Money > 0 Then
                                 Grid.Item(I, "FMoney") = Grid.Item(I, "FLessMoney")
                             Else
-                                Grid.Item(I, "FMoney") = Money + Grid.Item(I, "FLessMoney")
+                                Grid.Item(I, "FMoney") = Sign * Money + Grid.Item(I, "FLessMoney")
                                 Exit For
                             End If
                         Next
@@ -627,6 +631,7 @@ Module ModProc
     Private Sub BillEvent_OnAboutClick(ByVal sender As Object, ByVal e As Easy.Win.EasyBill.EventHandler.CommandClickEventArgs) Handles BillEvent.OnAboutClick
         Dim dlg As New frmAbout()
         dlg.ShowDialog()
+        dlg.Dispose()
         dlg = Nothing
         e.UnDoDefault = True
     End Sub
@@ -636,6 +641,7 @@ Module ModProc
     Private Sub BaseEvent_OnAboutClick(ByVal sender As Object, ByVal e As Easy.Win.EasyBase.EventHandler.CommandClickEventArgs) Handles BaseEvent.OnAboutClick
         Dim dlg As New frmAbout()
         dlg.ShowDialog()
+        dlg.Dispose()
         dlg = Nothing
         e.UnDoDefault = True
     End Sub
@@ -645,6 +651,7 @@ Module ModProc
     Private Sub ReportEvent_OnAboutClick(ByVal sender As Object, ByVal e As Easy.Win.EasyReport.EventHandler.CommandClickEventArgs) Handles ReportEvent.OnAboutClick
         Dim dlg As New frmAbout()
         dlg.ShowDialog()
+        dlg.Dispose()
         dlg = Nothing
         e.UnDoDefault = True
     End Sub
@@ -654,6 +661,7 @@ Module ModProc
     Private Sub UserEvent_OnAboutClick(ByVal sender As Object, ByVal e As Easy.Win.EasyUser.EventHandler.CommandClickEventArgs) Handles UserEvent.OnAboutClick
         Dim dlg As New frmAbout()
         dlg.ShowDialog()
+        dlg.Dispose()
         dlg = Nothing
         e.UnDoDefault = True
     End Sub
@@ -1245,9 +1253,9 @@ Module ModProc
                         ' after its detail row exists. Its comment records the source bill number;
                         ' single quotes are doubled so they survive inside the SQL literal.
                         Dim sqlBase As String = "Insert into Bill_StockPay_Base(FBillID,FBillNo,FBillType,FDate,FProviderID,FAccountID,FMoney,FMaker,FMakeDate,FDisabled,FCheck1,FChecker1,FCheckDate1,FComment)Values(" & _
-                            FBillID & ",'" & Replace(FBillNo, "'", "''") & "','StockPay','" & CType(e.DataWindow, Easy.Win.EasyBill.DataWindow).BaseItemValue("FDate") & "'," & CType(e.DataWindow, Easy.Win.EasyBill.DataWindow).BaseItemValue("FProviderID") & "," & _
+                            FBillID & ",'" & Replace(FBillNo, "'", "''") & "','StockPay','" & Format(CType(e.DataWindow, Easy.Win.EasyBill.DataWindow).BaseItemValue("FDate"), "yyyy-MM-dd") & "'," & CType(e.DataWindow, Easy.Win.EasyBill.DataWindow).BaseItemValue("FProviderID") & "," & _
                             CType(e.DataWindow, Easy.Win.EasyBill.DataWindow).BaseItemValue("FAccountID") & "," & CType(e.DataWindow, Easy.Win.EasyBill.DataWindow).BaseItemValue("FCurPayMoney") & ",'" & _
-                            Replace(EasyUser.GetLoginUserRealName, "'", "''") & "','" & CType(e.DataWindow, Easy.Win.EasyBill.DataWindow).BaseItemValue("FMakeDate") & "',0,0,'" & _
+                            Replace(EasyUser.GetLoginUserRealName, "'", "''") & "','" & Format(CType(e.DataWindow, Easy.Win.EasyBill.DataWindow).BaseItemValue("FMakeDate"), "yyyy-MM-dd HH:mm:ss") & "',0,0,'" & _
                             Replace(EasyUser.GetLoginUserRealName, "'", "''") & "','" & Format(EasyUser.GetServerDate, "yyyy-MM-dd") & "','由采购入库单" & _
                             Replace(CType(e.DataWindow, Easy.Win.EasyBill.DataWindow).BaseItemValue("FBillNo") & "", "'", "''") & "自动生成的付款单，不能对它修改或删除！')"
                         Cnn.Execute(sqlBase)
@@ -1292,9 +1300,9 @@ Module ModProc
                             Cnn.Execute("Delete from Bill_SaleGather_Detail Where FBillID=" & FBillID)
                         End If
                         Dim sqlBase As String = "Insert into Bill_SaleGather_Base(FBillID,FBillNo,FBillType,FDate,FClientID,FAccountID,FMoney,FMaker,FMakeDate,FDisabled,FCheck1,FChecker1,FCheckDate1,FComment)Values(" & _
-                            FBillID & ",'" & Replace(FBillNo, "'", "''") & "','SaleGather','" & CType(e.DataWindow, Easy.Win.EasyBill.DataWindow).BaseItemValue("FDate") & "'," & CType(e.DataWindow, Easy.Win.EasyBill.DataWindow).BaseItemValue("FClientID") & "," & _
+                            FBillID & ",'" & Replace(FBillNo, "'", "''") & "','SaleGather','" & Format(CType(e.DataWindow, Easy.Win.EasyBill.DataWindow).BaseItemValue("FDate"), "yyyy-MM-dd") & "'," & CType(e.DataWindow, Easy.Win.EasyBill.DataWindow).BaseItemValue("FClientID") & "," & _
                             CType(e.DataWindow, Easy.Win.EasyBill.DataWindow).BaseItemValue("FAccountID") & "," & CType(e.DataWindow, Easy.Win.EasyBill.DataWindow).BaseItemValue("FCurGatherMoney") & ",'" & _
-                            Replace(EasyUser.GetLoginUserRealName, "'", "''") & "','" & CType(e.DataWindow, Easy.Win.EasyBill.DataWindow).BaseItemValue("FMakeDate") & "',0,0,'" & _
+                            Replace(EasyUser.GetLoginUserRealName, "'", "''") & "','" & Format(CType(e.DataWindow, Easy.Win.EasyBill.DataWindow).BaseItemValue("FMakeDate"), "yyyy-MM-dd HH:mm:ss") & "',0,0,'" & _
                             Replace(EasyUser.GetLoginUserRealName, "'", "''") & "','" & Format(EasyUser.GetServerDate, "yyyy-MM-dd") & "','由销售出库单" & _
                             Replace(CType(e.DataWindow, Easy.Win.EasyBill.DataWindow).BaseItemValue("FBillNo") & "", "'", "''") & "自动生成的收款单，不能对它修改或删除！')"
                         Cnn.Execute(sqlBase)
@@ -1331,8 +1339,8 @@ Module ModProc
                         Cnn.Execute("Delete from Bill_Loss_Detail Where FBillID=" & FBillID)
                     End If
                     Dim sqlBase As String = "Insert into Bill_Loss_Base(FBillID,FBillNo,FBillType,FDate,FStorageID,FMaker,FMakeDate,FDisabled,FCheck1,FChecker1,FCheckDate1,FRemark)Values(" & _
-                        FBillID & ",'" & Replace(FBillNo, "'", "''") & "','LossBill','" & CType(e.DataWindow, Easy.Win.EasyBill.DataWindow).BaseItemValue("FDate") & "'," & CType(e.DataWindow, Easy.Win.EasyBill.DataWindow).BaseItemValue("FStorageID") & ",'" & _
-                        Replace(EasyUser.GetLoginUserRealName, "'", "''") & "','" & CType(e.DataWindow, Easy.Win.EasyBill.DataWindow).BaseItemValue("FMakeDate") & "',0,0,'" & _
+                        FBillID & ",'" & Replace(FBillNo, "'", "''") & "','LossBill','" & Format(CType(e.DataWindow, Easy.Win.EasyBill.DataWindow).BaseItemValue("FDate"), "yyyy-MM-dd") & "'," & CType(e.DataWindow, Easy.Win.EasyBill.DataWindow).BaseItemValue("FStorageID") & ",'" & _
+                        Replace(EasyUser.GetLoginUserRealName, "'", "''") & "','" & Format(CType(e.DataWindow, Easy.Win.EasyBill.DataWindow).BaseItemValue("FMakeDate"), "yyyy-MM-dd HH:mm:ss") & "',0,0,'" & _
                         Replace(EasyUser.GetLoginUserRealName, "'", "''") & "','" & Format(EasyUser.GetServerDate, "yyyy-MM-dd") & "','由盘点单" & _
                         Replace(CType(e.DataWindow, Easy.Win.EasyBill.DataWindow).BaseItemValue("FBillNo") & "", "'", "''") & "自动生成的损溢单，不能对它修改或删除！')"
                     Cnn.Execute(sqlBase)
@@ -1419,6 +1427,7 @@ Module ModProc
                 If EasyUser.CheckIsAdministrator Then
                     Dim dlg As New frmSysInitialize()
                     dlg.ShowDialog()
+                    dlg.Dispose()
                     dlg = Nothing
                 End If
             Case "MatInitMgr"
@@ -1452,6 +1461,7 @@ Module ModProc
                 If EasyUser.CheckEnabledBillCommand("CheckBill", "cmdNew") Then
                     Dim dlg As New frmSavePointStock
                     dlg.ShowDialog()
+                    dlg.Dispose()
                     dlg = Nothing
                 Else
                     MsgBox("对不起，您没有盘点单的录入权限，所以不能下发库存数据！", MsgBoxStyle.Exclamation, "提示")

@@ -34,11 +34,19 @@ Public Class frmSavePointStock
         Da = New SqlClient.SqlDataAdapter(Cmd)
         Da.Fill(dt)
 
-        ' Deletes by warehouse only, so a warehouse keeps at most one snapshot date.
-        Cnn.Execute("Delete from Materiel_Stock_Check Where FStorageID=" & StorageID)
-        For Each Row In dt.Rows
-            Cnn.Execute("Insert into Materiel_Stock_Check(FMaterielID,FStorageID,FDate,FStockNumber,FStockMoney)values(" & Row("FMaterielID") & "," & StorageID & ",'" & EasyDatePicker1.Value & "'," & Row("Less_Number") & "," & Row("Less_Money") & ")")
-        Next
+        ' Deletes by warehouse only, so a warehouse keeps at most one snapshot date. The delete and
+        ' the inserts share one transaction, so a failed insert keeps the old baseline.
+        Cnn.BeginTrans()
+        Try
+            Cnn.Execute("Delete from Materiel_Stock_Check Where FStorageID=" & StorageID)
+            For Each Row In dt.Rows
+                Cnn.Execute("Insert into Materiel_Stock_Check(FMaterielID,FStorageID,FDate,FStockNumber,FStockMoney)values(" & Row("FMaterielID") & "," & StorageID & ",'" & Format(EasyDatePicker1.Value, "yyyy-MM-dd") & "'," & Row("Less_Number") & "," & Row("Less_Money") & ")")
+            Next
+            Cnn.CommitTrans()
+        Catch ex As Exception
+            Cnn.RollbackTrans()
+            Throw
+        End Try
         Da = Nothing
     End Sub
 

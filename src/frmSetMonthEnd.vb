@@ -53,7 +53,7 @@ Public Class frmSetMonthEnd
         For Each row In tblForm.Rows
             ' Only forms whose template has an FPeriod field take part in closing.
             If Cnn.GetSingleValue("Select count(*) from t_m_ctl_base Where FTemplateID='" & row("FTemplateID") & "' And FFieldName='FPeriod'") > 0 Then
-                If Cnn.GetSingleValue("Select count(*) from " & row("FUpdateTableName") & " Where FBillType='" & row("FTemplateID") & "' And FDate between '" & Me.txtStartDate.Text & "' And '" & Format(Me.txtEndDate.Value, "yyyy-MM-dd") & "' And FCheck1=0 And FDisabled=0") > 0 Then
+                If Cnn.GetSingleValue("Select count(*) from " & row("FUpdateTableName") & " Where FBillType='" & row("FTemplateID") & "' And FDate between '" & Format(CDate(Me.txtStartDate.Text), "yyyy-MM-dd") & "' And '" & Format(Me.txtEndDate.Value, "yyyy-MM-dd") & "' And FCheck1=0 And FDisabled=0") > 0 Then
                     MsgBox("区间内还有未审核的" & row("FTemplateName") & "，请检查！", MsgBoxStyle.Exclamation, "提示")
                     Exit Sub
                 End If
@@ -62,13 +62,13 @@ Public Class frmSetMonthEnd
 
         Cnn.BeginTrans()
         Try
-            Cnn.Execute("Insert Into Period(FPeriod,FYear,FMonth,FStartDate,FEndDate,FCreateDate,FCreator)Values('" & sPeriod & "'," & Year(CDate(Me.txtEndDate.Value)) & "," & Month(CDate(Me.txtEndDate.Value)) & ",'" & Me.txtStartDate.Text & "','" & Format(Me.txtEndDate.Value, "yyyy-MM-dd") & "',getdate(),'" & Replace(EasyUser.GetLoginUserRealName, "'", "''") & "')")
+            Cnn.Execute("Insert Into Period(FPeriod,FYear,FMonth,FStartDate,FEndDate,FCreateDate,FCreator)Values('" & sPeriod & "'," & Year(CDate(Me.txtEndDate.Value)) & "," & Month(CDate(Me.txtEndDate.Value)) & ",'" & Format(CDate(Me.txtStartDate.Text), "yyyy-MM-dd") & "','" & Format(Me.txtEndDate.Value, "yyyy-MM-dd") & "',getdate(),'" & Replace(EasyUser.GetLoginUserRealName, "'", "''") & "')")
             ' Row '000000' holds the start date of the open period. Closing moves it to the day
             ' after the end date, so the next close starts there; reopening restores it.
-            Cnn.Execute("Update Period set FStartDate='" & Me.txtEndDate.Value.AddDays(1) & "' Where FPeriod='000000'")
+            Cnn.Execute("Update Period set FStartDate='" & Format(Me.txtEndDate.Value.AddDays(1), "yyyy-MM-dd") & "' Where FPeriod='000000'")
             For Each row In tblForm.Rows
                 If Cnn.GetSingleValue("Select count(*) from t_m_ctl_base Where FTemplateID='" & row("FTemplateID") & "' And FFieldName='FPeriod'") > 0 Then
-                    Cnn.Execute("Update " & row("FUpdateTableName") & " set FPeriod='" & sPeriod & "' Where FDate between '" & Me.txtStartDate.Text & "' And '" & Format(Me.txtEndDate.Value, "yyyy-MM-dd") & "'")
+                    Cnn.Execute("Update " & row("FUpdateTableName") & " set FPeriod='" & sPeriod & "' Where FDate between '" & Format(CDate(Me.txtStartDate.Text), "yyyy-MM-dd") & "' And '" & Format(Me.txtEndDate.Value, "yyyy-MM-dd") & "'")
                 End If
             Next
             If Me.chkRecountPrice.Checked Then

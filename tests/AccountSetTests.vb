@@ -98,7 +98,7 @@ Public Class AccountSetTests
     <Test>
     Public Sub StocktakeBaselineSavesOneStoragesClosingStock()
         OpeningAndOneInputOf306()
-        Assert.That(SavePointStock(201, #12/10/2026#, "Yes", "OK"), [Is].EqualTo({"确定计算并保存指定仓库指定日期的结存数据？", "下发完毕！"}))
+        DayFirst(Sub() Assert.That(SavePointStock(201, #12/10/2026#, "Yes", "OK"), [Is].EqualTo({"确定计算并保存指定仓库指定日期的结存数据？", "下发完毕！"})))
         Assert.That(Value("Select FStockNumber||'/'||FStockMoney||'/'||FDate from Materiel_Stock_Check Where FMaterielID=306 And FStorageID=201"), [Is].EqualTo("10/100/2026-12-10"))
         SavePointStock(201, #12/5/2026#, "Yes", "OK", "Yes")
         Assert.That(Value("Select count(*) from Materiel_Stock_Check Where FStorageID=201"), [Is].EqualTo(0))

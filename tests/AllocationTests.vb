@@ -50,6 +50,17 @@ Public Class AllocationTests
     End Sub
 
     <Test>
+    Public Sub OtherTypesApportionTheirAmountOverReturnedBills()
+        Sql("insert into Bill_StockInput_Base(FBillID,FBillNo,FBillType,FDate,FCheck1,FProviderID,FMoney,FPayMoney) values (1005,'RK1005','StockInput','2026-12-05',1,104,-100,0),(1006,'RK1006','StockInput','2026-12-06',1,104,-200,0)")
+        dw.BaseItemValue("FType") = 2
+        EasyBill.EventHandler.RaiseBaseItemValueChanged(Nothing, New Args.BaseItemValueChangedEventArgs With {.TemplateID = "StockPay", .Name = "FType", .DataWindow = dw})
+        Assert.That(Rows(dw.Grid, "FLessMoney"), [Is].EqualTo({-100, -200}))
+        dw.BaseItemValue("FMoney") = 150
+        Command("cmdAutoApportion")
+        Assert.That(Rows(dw.Grid, "FMoney"), [Is].EqualTo({-100, -50}))
+    End Sub
+
+    <Test>
     Public Sub RetrieveAsksFirstAndCommandsFollowTheMode()
         dw.Grid.Item(0, "FMoney") = 5
         Assert.That(Command("cmdRetrive", "No"), [Is].EqualTo({"执行重新检索结算单将清除当前已检索到的数据，确定执行？"}))

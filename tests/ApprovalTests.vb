@@ -81,9 +81,9 @@ Public Class ApprovalTests
 
     <Test>
     Public Sub ApprovedInputWritesItsPaymentVoucherWhichFollowsIt()
-        Raise(AddressOf EasyBill.EventHandler.RaiseAfterCheck1, Ev(Of Args.CancelEventArgs)(Input(0, 400), 1401))
+        DayFirst(Sub() Raise(AddressOf EasyBill.EventHandler.RaiseAfterCheck1, Ev(Of Args.CancelEventArgs)(Input(0, 400), 1401)))
         Dim pay = CInt(Value("Select FPayBillID from Bill_StockInput_Base Where FBillID=1401"))
-        Assert.That(Value("Select FCheck1||'/'||FMoney||'/'||FAccountID from Bill_StockPay_Base Where FBillID=" & pay), [Is].EqualTo("1/400/401"))
+        Assert.That(Value("Select FCheck1||'/'||FMoney||'/'||FAccountID||'/'||FDate from Bill_StockPay_Base Where FBillID=" & pay), [Is].EqualTo("1/400/401/2026-12-10"))
         Assert.That(Value("Select FInputMoney||'/'||FPayMoney||'/'||FLessMoney||'/'||FMoney from Bill_StockPay_Detail Where FBillID=" & pay), [Is].EqualTo("1000/0/1000/400"))
         Dim dw = Input(pay, 400)
         Raise(AddressOf EasyBill.EventHandler.RaiseAfterUnCheck1, Ev(Of Args.CancelEventArgs)(dw, 1401))

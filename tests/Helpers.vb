@@ -125,6 +125,17 @@ Friend Module Fixture
         Return dw
     End Function
 
+    ''' <summary>Runs the action with day-first dates, as on a machine whose date order differs from the server's.</summary>
+    Friend Sub DayFirst(ByVal action As Action)
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-GB")
+        Try
+            action()
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
+
     Friend Function Rows(ByVal grid As Easy.Win.EasyGrid, ByVal col As String) As List(Of Object)
         Return Enumerable.Range(0, grid.Rows.Count).Select(Function(i) grid.Item(i, col)).ToList()
     End Function

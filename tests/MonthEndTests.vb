@@ -43,12 +43,12 @@ Public Class MonthEndTests
 
     <Test>
     Public Sub CloseWithRecountThenReopen()
-        MonthEnd(Sub(w)
-                     Assert.That(w.txtEndDate.Value, [Is].EqualTo(#11/30/2026#))
-                     w.chkRecountPrice.Checked = True
-                     w.btnAccount.PerformClick()
-                 End Sub, "Yes", "OK")
-        Assert.That(Value("Select FEndDate from Period Where FPeriod='202611'"), [Is].EqualTo(#11/30/2026#))
+        DayFirst(Sub() MonthEnd(Sub(w)
+                                    Assert.That(w.txtEndDate.Value, [Is].EqualTo(#11/30/2026#))
+                                    w.chkRecountPrice.Checked = True
+                                    w.btnAccount.PerformClick()
+                                End Sub, "Yes", "OK"))
+        Assert.That(Value("Select FStartDate||'/'||FEndDate from Period Where FPeriod='202611'"), [Is].EqualTo("2026-11-01/2026-11-30"))
         Assert.That(Value("Select FStartDate from Period Where FPeriod='000000'"), [Is].EqualTo(#12/1/2026#))
         Assert.That(Value("Select FPeriod from Bill_StockInput_Base Where FBillID=1601"), [Is].EqualTo("202611"))
         Assert.That(Value("Select FCostMoney from Bill_SaleOutput_Detail Where FBillID=1602"), [Is].EqualTo(40))

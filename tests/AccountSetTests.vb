@@ -1,4 +1,4 @@
-''' <summary>Jobs 3, 7 and 8: system initialization, the carry-forward into a new account set, the stocktake baseline.</summary>
+''' <summary>System initialization, the carry-forward into a new account set, the stocktake baseline.</summary>
 Public Class AccountSetTests
 
     <SetUp>

@@ -1,6 +1,6 @@
 Imports Args = Easy.Win.EasyBill.EventHandler
 
-''' <summary>Jobs 10 and 11: payment allocation on a payment voucher, and picking order lines.</summary>
+''' <summary>Payment allocation on a payment voucher, and picking order lines.</summary>
 Public Class AllocationTests
     Private dw As Easy.Win.EasyBill.DataWindow
     Private Seen As List(Of String)

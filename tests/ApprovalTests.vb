@@ -1,6 +1,6 @@
 Imports Args = Easy.Win.EasyBill.EventHandler
 
-''' <summary>Jobs 13, 14 and 15: approval rules, generated vouchers and save rules.</summary>
+''' <summary>Approval rules, generated vouchers and save rules.</summary>
 Public Class ApprovalTests
 
     <SetUp>

@@ -1,5 +1,5 @@
 
-''' <summary>Jobs 5 and 6: period settings and month-end.</summary>
+''' <summary>Period settings and month-end.</summary>
 Public Class MonthEndTests
 
     <SetUp>

@@ -1,6 +1,6 @@
 Imports NPOI.HSSF.UserModel
 
-''' <summary>Job 4: opening stock, added by hand and imported from an .xls file.</summary>
+''' <summary>Opening stock, added by hand and imported from an .xls file.</summary>
 Public Class OpeningStockTests
 
     <SetUp>

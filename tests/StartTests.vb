@@ -1,4 +1,4 @@
-''' <summary>Jobs 1 and 2: the start through Main, and the script globals.</summary>
+''' <summary>The start through Main, and the script globals.</summary>
 Public Class StartTests
 
     <Test>

@@ -1,6 +1,6 @@
 Imports Args = Easy.Win.EasyBill.EventHandler
 
-''' <summary>Job 12: the stock count bill and the price adjustment.</summary>
+''' <summary>The stock count bill and the price adjustment.</summary>
 Public Class StockCountTests
     Private dw As Easy.Win.EasyBill.DataWindow
 

@@ -1,4 +1,4 @@
-''' <summary>Jobs 9, 16 and 17: base-data spelling, help and about, report drill-down.</summary>
+''' <summary>Base-data spelling, help and about, report drill-down.</summary>
 Public Class WindowEventTests
 
     <SetUp>

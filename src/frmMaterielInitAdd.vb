@@ -45,7 +45,7 @@ Public Class frmMaterielInitAdd
         Me.Close()
     End Sub
 
-    Private Sub frmProviderPriceEdit_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmMaterielInitAdd_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         EasyUser.SetSkin(Me)
         ' Product is filled only for a selected tree node with a positive ID, so focus then skips
         ' to the warehouse.

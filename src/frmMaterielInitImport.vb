@@ -19,7 +19,7 @@ Public Class frmMaterielInitImport
     End Sub
     Private Sub btnImport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnImport.Click
         Dim i As Integer, j As Integer, iCount As Integer
-        Dim ProductID As Integer, StorageID As Integer, iMaterielIDCol As Integer, iMaterielNameCol As Integer
+        Dim ProductID As Integer, StorageID As Integer, iMaterielCodeCol As Integer, iMaterielNameCol As Integer
         Dim iStorageCodeCol As Integer, iStorageNameCol As Integer, iNumberCol As Integer, iMoneyCol As Integer
         If txtImportFile.Text = "" Then
             MsgBox("请先指定导入文件！", MsgBoxStyle.Exclamation, "提示")
@@ -30,7 +30,7 @@ Public Class frmMaterielInitImport
         Dim book As New C1XLBook()
         book.Load(txtImportFile.Text)
         Dim sheet As XLSheet = book.Sheets(0)
-        iMaterielIDCol = -1
+        iMaterielCodeCol = -1
         iMaterielNameCol = -1
         iStorageCodeCol = -1
         iStorageNameCol = -1
@@ -41,7 +41,7 @@ Public Class frmMaterielInitImport
         For i = 0 To sheet.Columns.Count - 1
             Select Case Trim(sheet.Item(0, i).Value)
                 Case "商品代码"
-                    iMaterielIDCol = i
+                    iMaterielCodeCol = i
                 Case "商品名称及规格"
                     iMaterielNameCol = i
                 Case "仓库代码"
@@ -55,7 +55,7 @@ Public Class frmMaterielInitImport
             End Select
         Next
         ' Either the code or the name column is enough. When both exist, the code column is used.
-        If (iMaterielIDCol = -1 And iMaterielNameCol = -1) Then
+        If (iMaterielCodeCol = -1 And iMaterielNameCol = -1) Then
             MsgBox("缺少[商品代码]或者[商品名称及规格]列！", MsgBoxStyle.Exclamation, "提示")
             Exit Sub
         End If
@@ -78,8 +78,8 @@ Public Class frmMaterielInitImport
             ProgressBar1.Maximum = sheet.Rows.Count - 1
             For i = 1 To sheet.Rows.Count - 1
                 '开始查找货物
-                If iMaterielIDCol >= 0 Then
-                    ProductID = Cnn.GetSingleValue("Select FID from Base_Materiel Where FCode='" & SQLEncode(sheet.Item(i, iMaterielIDCol).Value) & "'")
+                If iMaterielCodeCol >= 0 Then
+                    ProductID = Cnn.GetSingleValue("Select FID from Base_Materiel Where FCode='" & SQLEncode(sheet.Item(i, iMaterielCodeCol).Value) & "'")
                 Else
                     ProductID = Cnn.GetSingleValue("Select FID from Base_Materiel Where FName='" & SQLEncode(sheet.Item(i, iMaterielNameCol).Value) & "'")
                 End If

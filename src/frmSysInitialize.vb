@@ -15,9 +15,9 @@ Public Class frmSysInitialize
             ' One transaction covers the whole wipe, so a failure at any step rolls back every
             ' delete and update already done.
             Cnn.BeginTrans()
-            Dim k As Integer = Cnn.CommandTimeout
-            ' Zero lifts the command time limit for the long deletes; the previous value in k is
-            ' restored after either commit or rollback.
+            Dim OldTimeout As Integer = Cnn.CommandTimeout
+            ' Zero lifts the command time limit for the long deletes; the previous value in OldTimeout
+            ' is restored after either commit or rollback.
             Cnn.CommandTimeout = 0
             Try
                 ' Every table listed in t_m_DBTable is emptied, whatever the keep option says.
@@ -59,7 +59,7 @@ Public Class frmSysInitialize
                 Cnn.RollbackTrans()
                 MsgBox("初始化失败，错误信息：" & Ex.Message, MsgBoxStyle.Exclamation)
             End Try
-            Cnn.CommandTimeout = k
+            Cnn.CommandTimeout = OldTimeout
         Else
             Return
         End If
@@ -68,7 +68,7 @@ Public Class frmSysInitialize
     ''' <summary>
     ''' btnOK starts disabled and is enabled only while chkConfirm is ticked.
     ''' </summary>
-    Private Sub CheckBox1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkConfirm.CheckedChanged
+    Private Sub chkConfirm_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkConfirm.CheckedChanged
         Me.btnOK.Enabled = Me.chkConfirm.Checked
     End Sub
 

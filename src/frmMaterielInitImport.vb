@@ -100,7 +100,7 @@ Public Class frmMaterielInitImport
                 ' Whether a stock row already exists for this product and warehouse decides
                 ' between insert and update. The two check boxes act independently, so with both
                 ' cleared nothing is written.
-                If Cnn.GetSingleValue("Select count(*) from Materiel_Stock Where FMaterielID=" & CStr(ProductID) & " And FStorageID=" & CStr(StorageID)) = 0 Then
+                If Cnn.GetSingleValue("Select count(*) from Materiel_Stock Where FMaterielID=" & ProductID & " And FStorageID=" & StorageID) = 0 Then
                     If chkAppend.Checked = True Then
                         ' Val reads the leading number of the cell text, so "12abc" gives 12 and a
                         ' blank or non-numeric cell gives 0.
@@ -111,7 +111,7 @@ Public Class frmMaterielInitImport
                 Else
                     If chkOverWrite.Checked = True Then
                         Cnn.Execute("Update Materiel_Stock set FInitNumber=" & Val(sheet.Item(i, iNumberCol).Value) & "," & _
-                                    "FInitMoney=" & Val(sheet.Item(i, iMoneyCol).Value) & " Where FMaterielID=" & CStr(ProductID) & " And FStorageID=" & CStr(StorageID))
+                                    "FInitMoney=" & Val(sheet.Item(i, iMoneyCol).Value) & " Where FMaterielID=" & ProductID & " And FStorageID=" & StorageID)
                         iCount = iCount + 1
                     End If
                 End If
@@ -122,7 +122,7 @@ Public Class frmMaterielInitImport
         book.Dispose()
         book = Nothing
         ' The count covers only rows inserted or updated, never the skipped ones.
-        MsgBox("成功导入或更新" & CStr(iCount) & "条期初数据！", MsgBoxStyle.Information, "提示")
+        MsgBox("成功导入或更新" & iCount & "条期初数据！", MsgBoxStyle.Information, "提示")
         DialogResult = Windows.Forms.DialogResult.OK
         Me.Close()
     End Sub

@@ -52,18 +52,18 @@ Public Class frmSavePointStock
 
     Private Sub btnDown_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDown.Click
         If DataComboBox1.Value = 0 Then
-            MsgBox("请指定盘点仓库！", 48)
+            MsgBox("请指定盘点仓库！", MsgBoxStyle.Exclamation)
             DataComboBox1.Focus()
             Exit Sub
         End If
 
         If EasyDatePicker1.Value = Nothing Then
-            MsgBox("请指定盘点日期！", 48)
+            MsgBox("请指定盘点日期！", MsgBoxStyle.Exclamation)
             EasyDatePicker1.Focus()
             Exit Sub
         End If
 
-        If MsgBox("确定计算并保存指定仓库指定日期的结存数据？", 36) = MsgBoxResult.No Then Exit Sub
+        If MsgBox("确定计算并保存指定仓库指定日期的结存数据？", MsgBoxStyle.Question + MsgBoxStyle.YesNo) = MsgBoxResult.No Then Exit Sub
 
         Label1.Visible = True
         ' Paints the waiting label before the blocking work below starts.
@@ -81,12 +81,12 @@ Public Class frmSavePointStock
         Dim dt As DataTable
 
         If EasyDatePicker1.Value = Nothing Then
-            MsgBox("请指定盘点日期！", 48)
+            MsgBox("请指定盘点日期！", MsgBoxStyle.Exclamation)
             EasyDatePicker1.Focus()
             Exit Sub
         End If
 
-        If MsgBox("确定计算并保存所有仓库指定日期的结存数据？", 36) = MsgBoxResult.No Then Exit Sub
+        If MsgBox("确定计算并保存所有仓库指定日期的结存数据？", MsgBoxStyle.Question + MsgBoxStyle.YesNo) = MsgBoxResult.No Then Exit Sub
 
         Label1.Visible = True
         Me.Refresh()
@@ -104,7 +104,7 @@ Public Class frmSavePointStock
     End Sub
 
     Private Sub btnDelSel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDelSel.Click
-        If EasyGrid1.Rows.Count > 0 AndAlso MsgBox("确定删除选定仓库的结存数据？", 36) = MsgBoxResult.Yes Then
+        If EasyGrid1.Rows.Count > 0 AndAlso MsgBox("确定删除选定仓库的结存数据？", MsgBoxStyle.Question + MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
             ' Removes every date saved for the selected row's warehouse, not only that row's date.
             Cnn.Execute("Delete from Materiel_Stock_Check Where FStorageID=" & EasyGrid1(, "FStorageID", , True))
 
@@ -115,7 +115,7 @@ Public Class frmSavePointStock
     Private Sub btnDelAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDelAll.Click
         Dim i As Int32
 
-        If EasyGrid1.Rows.Count > 0 AndAlso MsgBox("确定删除所有仓库的结存数据？", 36) = MsgBoxResult.Yes Then
+        If EasyGrid1.Rows.Count > 0 AndAlso MsgBox("确定删除所有仓库的结存数据？", MsgBoxStyle.Question + MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
             For i = 0 To EasyGrid1.Rows.Count - 1
                 Cnn.Execute("Delete from Materiel_Stock_Check Where FStorageID=" & EasyGrid1(i, "FStorageID", , True))
             Next

@@ -9,9 +9,9 @@ Module ModReport
     ''' assigned to this field. They then see events for every report raised through it, which is
     ''' why both filter on ReportID.
     ''' </summary>
-    Friend WithEvents [ReportEvent] As EventHandler
+    Friend WithEvents ReportEvent As EventHandler
     ''---报表加载完成一个时发生---
-    Private Sub ReportEvent_AfterLoad(ByVal sender As Object, ByVal e As EventHandler.LoadEventArgs) Handles [ReportEvent].AfterLoad
+    Private Sub ReportEvent_AfterLoad(ByVal sender As Object, ByVal e As EventHandler.LoadEventArgs) Handles ReportEvent.AfterLoad
         Dim Commands As Commands
         Select Case e.ReportID
             ' These IDs must match the ones tested in ReportEvent_CommandClick character for
@@ -34,13 +34,8 @@ Module ModReport
     ''' fresh parameter collection, so no filter values carry over from one click to the next, and
     ''' any combination not listed falls through and opens nothing.
     ''' </summary>
-    Private Sub ReportEvent_CommandClick(ByVal sender As Object, ByVal e As EventHandler.CommandClickEventArgs) Handles [ReportEvent].CommandClick
+    Private Sub ReportEvent_CommandClick(ByVal sender As Object, ByVal e As EventHandler.CommandClickEventArgs) Handles ReportEvent.CommandClick
         Dim Parameters As ParameterCollection
-        Dim cParameters As ParameterCollection
-        Dim cash_Parameters As ParameterCollection
-        Dim ProfitParameters As ParameterCollection
-        Dim OtherExpensesParameters As ParameterCollection
-        Dim BorrowParameters As ParameterCollection
         ' OtherIn and OtherOut appear under both CachFlow and WorkingStatus and, from either
         ' report, open the same detail report with the same parameter set.
         Select Case e.ReportID
@@ -79,100 +74,100 @@ Module ModReport
                                 Parameters = Nothing
                             Case "BorrowIn"
                                 '收回借款
-                                BorrowParameters = New ParameterCollection
-                                EasyWhere.SetInitParameter("PeriodFilter", ParameterTypeEnum.Edit, BorrowParameters)
-                                BorrowParameters("@startDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@startDate").Value
-                                BorrowParameters("@startDate").InputValue = BorrowParameters("@startDate").Value
-                                BorrowParameters("@startDate").Descript = BorrowParameters("@startDate").Value
-                                BorrowParameters("@endDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@endDate").Value
-                                BorrowParameters("@endDate").InputValue = BorrowParameters("@endDate").Value
-                                BorrowParameters("@endDate").Descript = BorrowParameters("@endDate").Value
+                                Parameters = New ParameterCollection
+                                EasyWhere.SetInitParameter("PeriodFilter", ParameterTypeEnum.Edit, Parameters)
+                                Parameters("@startDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@startDate").Value
+                                Parameters("@startDate").InputValue = Parameters("@startDate").Value
+                                Parameters("@startDate").Descript = Parameters("@startDate").Value
+                                Parameters("@endDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@endDate").Value
+                                Parameters("@endDate").InputValue = Parameters("@endDate").Value
+                                Parameters("@endDate").Descript = Parameters("@endDate").Value
                                 ' The sixth argument is a filter on alias a of the detail query,
                                 ' so BorrowDetail must expose FDirection under that alias.
                                 ' BorrowIn and BorrowBackOut open the same report and are kept
                                 ' apart only by this FDirection value, which must match the stored
                                 ' text exactly.
-                                EasyReport.ShowReport("BorrowDetail", Easy.Win.EasyReport.FormShowConstants.Modal, RetrieveAfterOpenEnum.None, , , "a.FDirection='借入款'",,BorrowParameters)
-                                BorrowParameters = Nothing
+                                EasyReport.ShowReport("BorrowDetail", Easy.Win.EasyReport.FormShowConstants.Modal, RetrieveAfterOpenEnum.None, , , "a.FDirection='借入款'",,Parameters)
+                                Parameters = Nothing
                             Case "LendBackIn"
                                 '收回借款
-                                BorrowParameters = New ParameterCollection
-                                EasyWhere.SetInitParameter("PeriodFilter", ParameterTypeEnum.Edit, BorrowParameters)
-                                BorrowParameters("@startDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@startDate").Value
-                                BorrowParameters("@startDate").InputValue = BorrowParameters("@startDate").Value
-                                BorrowParameters("@startDate").Descript = BorrowParameters("@startDate").Value
-                                BorrowParameters("@endDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@endDate").Value
-                                BorrowParameters("@endDate").InputValue = BorrowParameters("@endDate").Value
-                                BorrowParameters("@endDate").Descript = BorrowParameters("@endDate").Value
+                                Parameters = New ParameterCollection
+                                EasyWhere.SetInitParameter("PeriodFilter", ParameterTypeEnum.Edit, Parameters)
+                                Parameters("@startDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@startDate").Value
+                                Parameters("@startDate").InputValue = Parameters("@startDate").Value
+                                Parameters("@startDate").Descript = Parameters("@startDate").Value
+                                Parameters("@endDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@endDate").Value
+                                Parameters("@endDate").InputValue = Parameters("@endDate").Value
+                                Parameters("@endDate").Descript = Parameters("@endDate").Value
                                 ' LendBackIn and LendOut both open LendDetail; the FDirection
                                 ' literal is the only thing that separates the two.
-                                EasyReport.ShowReport("LendDetail", FormShowConstants.Modal, RetrieveAfterOpenEnum.None,,, "a.FDirection='收回借款'",, BorrowParameters)
-                                BorrowParameters = Nothing
+                                EasyReport.ShowReport("LendDetail", FormShowConstants.Modal, RetrieveAfterOpenEnum.None,,, "a.FDirection='收回借款'",, Parameters)
+                                Parameters = Nothing
                             Case "OtherIn"
                                 '其他收入
-                                OtherExpensesParameters = New ParameterCollection
+                                Parameters = New ParameterCollection
                                 ' Other-income details are initialised from the ExpensesDetail
                                 ' parameter set, the same set used for OtherOut, even though the
                                 ' report opened is OtherInDetail; renaming a date parameter in
                                 ' that set affects both branches.
-                                EasyWhere.SetInitParameter("ExpensesDetail", ParameterTypeEnum.Edit, OtherExpensesParameters)
-                                OtherExpensesParameters("@startDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@startDate").Value
-                                OtherExpensesParameters("@startDate").InputValue = OtherExpensesParameters("@startDate").Value
-                                OtherExpensesParameters("@startDate").Descript = OtherExpensesParameters("@startDate").Value
-                                OtherExpensesParameters("@endDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@endDate").Value
-                                OtherExpensesParameters("@endDate").InputValue = OtherExpensesParameters("@endDate").Value
-                                OtherExpensesParameters("@endDate").Descript = OtherExpensesParameters("@endDate").Value
-                                EasyReport.ShowReport("OtherInDetail", FormShowConstants.Modal, RetrieveAfterOpenEnum.None,,,,,OtherExpensesParameters)
-                                OtherExpensesParameters = Nothing
+                                EasyWhere.SetInitParameter("ExpensesDetail", ParameterTypeEnum.Edit, Parameters)
+                                Parameters("@startDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@startDate").Value
+                                Parameters("@startDate").InputValue = Parameters("@startDate").Value
+                                Parameters("@startDate").Descript = Parameters("@startDate").Value
+                                Parameters("@endDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@endDate").Value
+                                Parameters("@endDate").InputValue = Parameters("@endDate").Value
+                                Parameters("@endDate").Descript = Parameters("@endDate").Value
+                                EasyReport.ShowReport("OtherInDetail", FormShowConstants.Modal, RetrieveAfterOpenEnum.None,,,,,Parameters)
+                                Parameters = Nothing
                             Case "Pay"
                                 '支付货款
-                                cParameters = New ParameterCollection
-                                EasyWhere.SetInitParameter("PeriodFilter", ParameterTypeEnum.Edit, cParameters)
-                                cParameters("@startDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@startDate").Value
-                                cParameters("@startDate").InputValue = cParameters("@startDate").Value
-                                cParameters("@startDate").Descript = cParameters("@startDate").Value
-                                cParameters("@endDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@endDate").Value
-                                cParameters("@endDate").InputValue = cParameters("@endDate").Value
-                                cParameters("@endDate").Descript = cParameters("@endDate").Value
-                                EasyReport.ShowReport("PayList", FormShowConstants.Modal, RetrieveAfterOpenEnum.None,,,,,cParameters)
-                                cParameters = Nothing
+                                Parameters = New ParameterCollection
+                                EasyWhere.SetInitParameter("PeriodFilter", ParameterTypeEnum.Edit, Parameters)
+                                Parameters("@startDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@startDate").Value
+                                Parameters("@startDate").InputValue = Parameters("@startDate").Value
+                                Parameters("@startDate").Descript = Parameters("@startDate").Value
+                                Parameters("@endDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@endDate").Value
+                                Parameters("@endDate").InputValue = Parameters("@endDate").Value
+                                Parameters("@endDate").Descript = Parameters("@endDate").Value
+                                EasyReport.ShowReport("PayList", FormShowConstants.Modal, RetrieveAfterOpenEnum.None,,,,,Parameters)
+                                Parameters = Nothing
                             Case "LendOut"
                                 '借出款
-                                cash_Parameters = New ParameterCollection
-                                EasyWhere.SetInitParameter("PeriodFilter", ParameterTypeEnum.Edit, cash_Parameters)
-                                cash_Parameters("@startDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@startDate").Value
-                                cash_Parameters("@startDate").InputValue = cash_Parameters("@startDate").Value
-                                cash_Parameters("@startDate").Descript = cash_Parameters("@startDate").Value
-                                cash_Parameters("@endDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@endDate").Value
-                                cash_Parameters("@endDate").InputValue = cash_Parameters("@endDate").Value
-                                cash_Parameters("@endDate").Descript = cash_Parameters("@endDate").Value
-                                EasyReport.ShowReport("LendDetail", FormShowConstants.Modal, RetrieveAfterOpenEnum.None,,, "a.FDirection='借出款'",, cash_Parameters)
-                                cash_Parameters = Nothing
+                                Parameters = New ParameterCollection
+                                EasyWhere.SetInitParameter("PeriodFilter", ParameterTypeEnum.Edit, Parameters)
+                                Parameters("@startDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@startDate").Value
+                                Parameters("@startDate").InputValue = Parameters("@startDate").Value
+                                Parameters("@startDate").Descript = Parameters("@startDate").Value
+                                Parameters("@endDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@endDate").Value
+                                Parameters("@endDate").InputValue = Parameters("@endDate").Value
+                                Parameters("@endDate").Descript = Parameters("@endDate").Value
+                                EasyReport.ShowReport("LendDetail", FormShowConstants.Modal, RetrieveAfterOpenEnum.None,,, "a.FDirection='借出款'",, Parameters)
+                                Parameters = Nothing
                             Case "BorrowBackOut"
                                 '支付借款
-                                BorrowParameters = New ParameterCollection
-                                EasyWhere.SetInitParameter("PeriodFilter", ParameterTypeEnum.Edit, BorrowParameters)
-                                BorrowParameters("@startDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@startDate").Value
-                                BorrowParameters("@startDate").InputValue = BorrowParameters("@startDate").Value
-                                BorrowParameters("@startDate").Descript = BorrowParameters("@startDate").Value
-                                BorrowParameters("@endDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@endDate").Value
-                                BorrowParameters("@endDate").InputValue = BorrowParameters("@endDate").Value
-                                BorrowParameters("@endDate").Descript = BorrowParameters("@endDate").Value
+                                Parameters = New ParameterCollection
+                                EasyWhere.SetInitParameter("PeriodFilter", ParameterTypeEnum.Edit, Parameters)
+                                Parameters("@startDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@startDate").Value
+                                Parameters("@startDate").InputValue = Parameters("@startDate").Value
+                                Parameters("@startDate").Descript = Parameters("@startDate").Value
+                                Parameters("@endDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@endDate").Value
+                                Parameters("@endDate").InputValue = Parameters("@endDate").Value
+                                Parameters("@endDate").Descript = Parameters("@endDate").Value
                                 ' Same report as BorrowIn, narrowed to the other direction value.
-                                EasyReport.ShowReport("BorrowDetail", Easy.Win.EasyReport.FormShowConstants.Modal, RetrieveAfterOpenEnum.None, , ,"a.FDirection='还借款'", , BorrowParameters)
-                                BorrowParameters = Nothing
+                                EasyReport.ShowReport("BorrowDetail", Easy.Win.EasyReport.FormShowConstants.Modal, RetrieveAfterOpenEnum.None, , ,"a.FDirection='还借款'", , Parameters)
+                                Parameters = Nothing
                             Case "OtherOut"
                                 '其他支出
-                                OtherExpensesParameters = New ParameterCollection
-                                EasyWhere.SetInitParameter("ExpensesDetail", ParameterTypeEnum.Edit, OtherExpensesParameters)
-                                OtherExpensesParameters("@startDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@startDate").Value
-                                OtherExpensesParameters("@startDate").InputValue = OtherExpensesParameters("@startDate").Value
-                                OtherExpensesParameters("@startDate").Descript = OtherExpensesParameters("@startDate").Value
-                                OtherExpensesParameters("@endDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@endDate").Value
-                                OtherExpensesParameters("@endDate").InputValue = OtherExpensesParameters("@endDate").Value
-                                OtherExpensesParameters("@endDate").Descript = OtherExpensesParameters("@endDate").Value
-                                EasyReport.ShowReport("ExpensesDetail", FormShowConstants.Modal, RetrieveAfterOpenEnum.None,,,,,OtherExpensesParameters)
-                                OtherExpensesParameters = Nothing
+                                Parameters = New ParameterCollection
+                                EasyWhere.SetInitParameter("ExpensesDetail", ParameterTypeEnum.Edit, Parameters)
+                                Parameters("@startDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@startDate").Value
+                                Parameters("@startDate").InputValue = Parameters("@startDate").Value
+                                Parameters("@startDate").Descript = Parameters("@startDate").Value
+                                Parameters("@endDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@endDate").Value
+                                Parameters("@endDate").InputValue = Parameters("@endDate").Value
+                                Parameters("@endDate").Descript = Parameters("@endDate").Value
+                                EasyReport.ShowReport("ExpensesDetail", FormShowConstants.Modal, RetrieveAfterOpenEnum.None,,,,,Parameters)
+                                Parameters = Nothing
                         End Select
 
 
@@ -186,70 +181,70 @@ Module ModReport
                         Select Case fk
                             Case "SaleGather"
                                 '销售收款表
-                                ProfitParameters = New ParameterCollection
-                                EasyWhere.SetInitParameter("PeriodFilter", ParameterTypeEnum.Edit, ProfitParameters)
-                                ProfitParameters("@startDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@startDate").Value
-                                ProfitParameters("@startDate").InputValue = ProfitParameters("@startDate").Value
-                                ProfitParameters("@startDate").Descript = ProfitParameters("@startDate").Value
-                                ProfitParameters("@endDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@endDate").Value
-                                ProfitParameters("@endDate").InputValue = ProfitParameters("@endDate").Value
-                                ProfitParameters("@endDate").Descript = ProfitParameters("@endDate").Value
-                                EasyReport.ShowReport("GatherList", Easy.Win.EasyReport.FormShowConstants.Modal, RetrieveAfterOpenEnum.None,,,,, ProfitParameters)
-                                ProfitParameters = Nothing
+                                Parameters = New ParameterCollection
+                                EasyWhere.SetInitParameter("PeriodFilter", ParameterTypeEnum.Edit, Parameters)
+                                Parameters("@startDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@startDate").Value
+                                Parameters("@startDate").InputValue = Parameters("@startDate").Value
+                                Parameters("@startDate").Descript = Parameters("@startDate").Value
+                                Parameters("@endDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@endDate").Value
+                                Parameters("@endDate").InputValue = Parameters("@endDate").Value
+                                Parameters("@endDate").Descript = Parameters("@endDate").Value
+                                EasyReport.ShowReport("GatherList", Easy.Win.EasyReport.FormShowConstants.Modal, RetrieveAfterOpenEnum.None,,,,, Parameters)
+                                Parameters = Nothing
                             Case "Profit"
                                 '盈利详情表
-                                ProfitParameters = New ParameterCollection
-                                EasyWhere.SetInitParameter("PeriodFilter", ParameterTypeEnum.Edit, ProfitParameters)
-                                ProfitParameters("@startDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@startDate").Value
-                                ProfitParameters("@startDate").InputValue = ProfitParameters("@startDate").Value
-                                ProfitParameters("@startDate").Descript = ProfitParameters("@startDate").Value
-                                ProfitParameters("@endDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@endDate").Value
-                                ProfitParameters("@endDate").InputValue = ProfitParameters("@endDate").Value
-                                ProfitParameters("@endDate").Descript = ProfitParameters("@endDate").Value
+                                Parameters = New ParameterCollection
+                                EasyWhere.SetInitParameter("PeriodFilter", ParameterTypeEnum.Edit, Parameters)
+                                Parameters("@startDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@startDate").Value
+                                Parameters("@startDate").InputValue = Parameters("@startDate").Value
+                                Parameters("@startDate").Descript = Parameters("@startDate").Value
+                                Parameters("@endDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@endDate").Value
+                                Parameters("@endDate").InputValue = Parameters("@endDate").Value
+                                Parameters("@endDate").Descript = Parameters("@endDate").Value
                                 ' Profit and Loss share the LossDetail report and differ only in
                                 ' the sign filter on b.FNumber. With "b.FNumber>0" here and
                                 ' "b.FNumber<0" under Loss, a line whose FNumber is exactly zero
                                 ' shows in neither detail.
-                                EasyReport.ShowReport("LossDetail", FormShowConstants.Modal, RetrieveAfterOpenEnum.None,,, "b.FNumber>0",, ProfitParameters)
-                                ProfitParameters = Nothing
+                                EasyReport.ShowReport("LossDetail", FormShowConstants.Modal, RetrieveAfterOpenEnum.None,,, "b.FNumber>0",, Parameters)
+                                Parameters = Nothing
                             Case "OtherIn"
                                 '其他收入
-                                OtherExpensesParameters = New ParameterCollection
-                                EasyWhere.SetInitParameter("ExpensesDetail", ParameterTypeEnum.Edit, OtherExpensesParameters)
-                                OtherExpensesParameters("@startDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@startDate").Value
-                                OtherExpensesParameters("@startDate").InputValue = OtherExpensesParameters("@startDate").Value
-                                OtherExpensesParameters("@startDate").Descript = OtherExpensesParameters("@startDate").Value
-                                OtherExpensesParameters("@endDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@endDate").Value
-                                OtherExpensesParameters("@endDate").InputValue = OtherExpensesParameters("@endDate").Value
-                                OtherExpensesParameters("@endDate").Descript = OtherExpensesParameters("@endDate").Value
-                                EasyReport.ShowReport("OtherInDetail", FormShowConstants.Modal, RetrieveAfterOpenEnum.None,,,,,OtherExpensesParameters)
-                                OtherExpensesParameters = Nothing
+                                Parameters = New ParameterCollection
+                                EasyWhere.SetInitParameter("ExpensesDetail", ParameterTypeEnum.Edit, Parameters)
+                                Parameters("@startDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@startDate").Value
+                                Parameters("@startDate").InputValue = Parameters("@startDate").Value
+                                Parameters("@startDate").Descript = Parameters("@startDate").Value
+                                Parameters("@endDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@endDate").Value
+                                Parameters("@endDate").InputValue = Parameters("@endDate").Value
+                                Parameters("@endDate").Descript = Parameters("@endDate").Value
+                                EasyReport.ShowReport("OtherInDetail", FormShowConstants.Modal, RetrieveAfterOpenEnum.None,,,,,Parameters)
+                                Parameters = Nothing
                             Case "Loss"
                                 '亏损详情表
-                                ProfitParameters = New ParameterCollection
-                                EasyWhere.SetInitParameter("PeriodFilter", ParameterTypeEnum.Edit, ProfitParameters)
-                                ProfitParameters("@startDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@startDate").Value
-                                ProfitParameters("@startDate").InputValue = ProfitParameters("@startDate").Value
-                                ProfitParameters("@startDate").Descript = ProfitParameters("@startDate").Value
-                                ProfitParameters("@endDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@endDate").Value
-                                ProfitParameters("@endDate").InputValue = ProfitParameters("@endDate").Value
-                                ProfitParameters("@endDate").Descript = ProfitParameters("@endDate").Value
+                                Parameters = New ParameterCollection
+                                EasyWhere.SetInitParameter("PeriodFilter", ParameterTypeEnum.Edit, Parameters)
+                                Parameters("@startDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@startDate").Value
+                                Parameters("@startDate").InputValue = Parameters("@startDate").Value
+                                Parameters("@startDate").Descript = Parameters("@startDate").Value
+                                Parameters("@endDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@endDate").Value
+                                Parameters("@endDate").InputValue = Parameters("@endDate").Value
+                                Parameters("@endDate").Descript = Parameters("@endDate").Value
                                 ' The strict "<0" pairs with the strict ">0" under Profit, so
                                 ' zero-valued lines are left out of both.
-                                EasyReport.ShowReport("LossDetail", FormShowConstants.Modal, RetrieveAfterOpenEnum.None,, , "b.FNumber<0",, ProfitParameters)
-                                ProfitParameters = Nothing
+                                EasyReport.ShowReport("LossDetail", FormShowConstants.Modal, RetrieveAfterOpenEnum.None,, , "b.FNumber<0",, Parameters)
+                                Parameters = Nothing
                             Case "OtherOut"
                                 '其他支出
-                                OtherExpensesParameters = New ParameterCollection
-                                EasyWhere.SetInitParameter("ExpensesDetail", ParameterTypeEnum.Edit, OtherExpensesParameters)
-                                OtherExpensesParameters("@startDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@startDate").Value
-                                OtherExpensesParameters("@startDate").InputValue = OtherExpensesParameters("@startDate").Value
-                                OtherExpensesParameters("@startDate").Descript = OtherExpensesParameters("@startDate").Value
-                                OtherExpensesParameters("@endDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@endDate").Value
-                                OtherExpensesParameters("@endDate").InputValue = OtherExpensesParameters("@endDate").Value
-                                OtherExpensesParameters("@endDate").Descript = OtherExpensesParameters("@endDate").Value
-                                EasyReport.ShowReport("ExpensesDetail", FormShowConstants.Modal, RetrieveAfterOpenEnum.None,,,,,OtherExpensesParameters)
-                                OtherExpensesParameters = Nothing
+                                Parameters = New ParameterCollection
+                                EasyWhere.SetInitParameter("ExpensesDetail", ParameterTypeEnum.Edit, Parameters)
+                                Parameters("@startDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@startDate").Value
+                                Parameters("@startDate").InputValue = Parameters("@startDate").Value
+                                Parameters("@startDate").Descript = Parameters("@startDate").Value
+                                Parameters("@endDate").Value = EasyReport.FilterParameters(CType(sender, ReportForm))("@endDate").Value
+                                Parameters("@endDate").InputValue = Parameters("@endDate").Value
+                                Parameters("@endDate").Descript = Parameters("@endDate").Value
+                                EasyReport.ShowReport("ExpensesDetail", FormShowConstants.Modal, RetrieveAfterOpenEnum.None,,,,,Parameters)
+                                Parameters = Nothing
                         End Select
 
 
